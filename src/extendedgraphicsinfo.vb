@@ -10,16 +10,14 @@ Public Class extendedgraphicsinfo
         objDY.Options.EnumerateDeep = True
         For Each oReturn As ManagementBaseObject In objDY.Get()
             For Each oProperty As PropertyData In oReturn.Properties
-                ' Late-bound comparison, so a value equal to its type's default, such as 0 or an
-                ' empty string, also shows "(no value)".
-                If oProperty.Value <> Nothing Then
+                If oProperty.Value IsNot Nothing Then
                     p3 = oProperty.Value.ToString
                 Else
                     p3 = "(no value)"
                 End If
-                ' Every adapter's lines are appended in turn, with no separator between adapters.
                 RichTextBox1.Text = RichTextBox1.Text + oProperty.Name + ":" + p3 + vbNewLine
             Next
+            RichTextBox1.Text = RichTextBox1.Text + vbNewLine
         Next
 
     End Sub

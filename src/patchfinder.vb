@@ -33,10 +33,11 @@ Public Class patchfinder
                 Button3.Enabled = True
             Else
                 If verinfo.FilePrivatePart = 44088 Then
-                    If MsgBox("Your current build is eligible for the Multiplayer Beta patch. Be aware that this will disable compatibility mode. Do you wish to download this patch? (Yes = Download Multiplayer Beta patch,No=Download non-multiplayer hotfix patch", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Patch Choice") <> MsgBoxResult.Yes Then
+                    If MsgBox("Your current build is eligible for the Multiplayer Beta patch. Be aware that this will disable compatibility mode. Do you wish to download this patch? (Yes = Download Multiplayer Beta patch,No=Download non-multiplayer hotfix patch", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Patch Choice") = MsgBoxResult.Yes Then
+                        Label5.Text = "44088_to_46170.exe"
+                        Button3.Enabled = True
                         Exit Sub
                     End If
-                    Label5.Text = "44088_to_46170.exe"
                 End If
                 Try
                     'should be filename. 
@@ -101,7 +102,7 @@ Public Class patchfinder
         Me.Refresh()
     End Sub
 
-    Private Sub patchfinder_HelpButtonClicked(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.HelpButtonClicked
-        Call Shell("http://updates.justflight.info/jt/TRS2009/Trainz2009Update.exe")
+    Private Sub patchfinder_HelpButtonClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.HelpButtonClicked, MyBase.HelpRequested
+        Call Process.Start("http://updates.justflight.info/jt/TRS2009/Trainz2009Update.exe")
     End Sub
 End Class
