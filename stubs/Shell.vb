@@ -4,7 +4,7 @@
 Friend Module ShellStandIn
 
     Function Shell(ByVal PathName As String, ByVal Style As AppWinStyle, ByVal Wait As Boolean) As Integer
-        Dim program As Process = Process.Start(New ProcessStartInfo("mono", PathName) With {.UseShellExecute = False})
+        Dim program As Global.System.Diagnostics.Process = Global.System.Diagnostics.Process.Start(New ProcessStartInfo("mono", PathName) With {.UseShellExecute = False})
         If Wait Then program.WaitForExit()
         Return program.Id
     End Function

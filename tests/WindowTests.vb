@@ -5,6 +5,8 @@ Imports System.Windows.Forms
 Imports PC_Information_Application
 Imports Xunit
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class WindowTests
 
     <Fact>
