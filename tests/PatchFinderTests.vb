@@ -80,10 +80,15 @@ Public Class PatchFinderTests
         Return shown
     End Function
 
-    ' Steps 1 and 2: chooses the folder in the folder dialog, then finds its patch.
-    Private Shared Function FindPatch(ByVal finder As patchfinder, ByVal folder As String, Optional ByVal answer As String = "OK") As List(Of String)
+    ' Step 1: chooses the folder in the folder dialog.
+    Private Shared Function SelectFolder(ByVal finder As patchfinder, ByVal folder As String) As List(Of String)
         finder.FolderBrowserDialog1.SelectedPath = folder
-        Answering(Sub() finder.Button1.PerformClick())
+        Return Answering(Sub() finder.Button1.PerformClick())
+    End Function
+
+    ' Steps 1 and 2: chooses the folder, then finds its patch.
+    Private Shared Function FindPatch(ByVal finder As patchfinder, ByVal folder As String, Optional ByVal answer As String = "OK") As List(Of String)
+        SelectFolder(finder, folder)
         Return Answering(Sub() finder.Button2.PerformClick(), answer)
     End Function
 
@@ -92,8 +97,7 @@ Public Class PatchFinderTests
         Dim folder = stands.Trainz(45123)
         Using finder As New patchfinder
             finder.Show()
-            finder.FolderBrowserDialog1.SelectedPath = folder
-            Assert.Single(Answering(Sub() finder.Button1.PerformClick()))
+            Assert.Single(SelectFolder(finder, folder))
             Assert.Equal(folder, finder.Label3.Text)
             Assert.True(finder.Button2.Enabled)
         End Using
