@@ -19,7 +19,12 @@ Public Class patchfinder
             Dim temp As String
             temp = My.Computer.FileSystem.GetTempFileName()
             My.Computer.FileSystem.DeleteFile(temp, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
-            My.Computer.Network.DownloadFile("http://www.auran.com/servicepacks/", temp)
+            Try
+                My.Computer.Network.DownloadFile("http://www.auran.com/servicepacks/", temp)
+            Catch ex As Exception
+                MsgBox("Unable to download the list of patches." + Chr(13) + "Message:" + ex.Message, MsgBoxStyle.Critical, "Error")
+                Exit Sub
+            End Try
             Dim html As String
             html = My.Computer.FileSystem.ReadAllText(temp)
             Dim verinfo As FileVersionInfo = FileVersionInfo.GetVersionInfo(executable.FullName)
@@ -76,13 +81,23 @@ Public Class patchfinder
     Private Sub wclient_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles wclient.DownloadFileCompleted
         CheckForIllegalCrossThreadCalls = False
 
+        If e.Error IsNot Nothing AndAlso e.UserState Is Nothing Then
+            wclient.DownloadFileAsync(New Uri("http://download.ts2009.com/Beta/" & Label5.Text), My.Computer.FileSystem.SpecialDirectories.Temp + "\" + Label5.Text, "Beta")
+            Exit Sub
+        ElseIf e.Error IsNot Nothing Then
+            Label7.Text = "Download failed."
+            MsgBox("Unable to download the patch." + Chr(13) + "Message:" + e.Error.Message, MsgBoxStyle.Critical, "Error")
+            Button1.Enabled = True
+            Button2.Enabled = True
+            Exit Sub
+        End If
         Button1.Enabled = False
         Button2.Enabled = False
         Button3.Enabled = False
         Label7.Text = "Installing Patch, please Wait... (The program may freeze during patching)"
         My.Application.DoEvents()
         Try
-            Dim patchfile As String = """" & My.Computer.FileSystem.SpecialDirectories.Temp & "\" & Label5.Text & """ " & Label3.Text & "/o " & Label3.Text
+            Dim patchfile As String = """" & My.Computer.FileSystem.SpecialDirectories.Temp & "\" & Label5.Text & """ """ & Label3.Text & """ /o """ & Label3.Text & """"
             Shell(patchfile, AppWinStyle.NormalFocus, True)
             My.Application.DoEvents()
         Catch ex As Exception

@@ -7,8 +7,8 @@ Imports System.Windows.Forms
 Imports PC_Information_Application
 Imports Xunit
 
-' The servicepacks stand-in on a port and folder of the tests' own, as the proxy, and Trainz
-' folders of the builds that the tests ask for.
+' The servicepacks stand-in on a port and folder of the tests' own, as the proxy, with the
+' Multiplayer Beta patch only on the Beta server, and Trainz folders of the builds that the tests ask for.
 Public Class StandIns
     Implements IDisposable
 
@@ -21,6 +21,7 @@ Public Class StandIns
         For Each name In {"45123_to_48249.exe", "44088_to_44531.exe"}
             File.Copy(Path.Combine(stubs, "trainz.exe"), Path.Combine(patches, name))
         Next
+        File.Copy(Path.Combine(stubs, "trainz.exe"), Path.Combine(Directory.CreateDirectory(Path.Combine(patches, "Beta")).FullName, "44088_to_46170.exe"))
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
         probe.Start()
         Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port
@@ -37,9 +38,9 @@ Public Class StandIns
         Next
     End Sub
 
-    ' A Trainz folder whose bin/trainz.exe is the trainz stand-in with the build in its version block.
+    ' A Trainz folder, its path with a space, whose bin/trainz.exe is the trainz stand-in with the build in its version block.
     Public Function Trainz(ByVal build As Integer) As String
-        Dim folder = Path.Combine(Root, "trainz" & build)
+        Dim folder = Path.Combine(Root, "trainz " & build)
         Dim bytes = File.ReadAllBytes(Path.Combine(stubs, "trainz.exe"))
         Dim block = Enumerable.Range(0, bytes.Length - 4).First(Function(i) BitConverter.ToUInt32(bytes, i) = &HFEEF04BDUI)
         BitConverter.GetBytes(CUShort(build)).CopyTo(bytes, block + 12)
@@ -92,6 +93,17 @@ Public Class PatchFinderTests
         Return Answering(Sub() finder.Button2.PerformClick(), answer)
     End Function
 
+    ' Step 3: downloads and installs, answering each message with OK, until step 1 is enabled again.
+    Private Shared Function Install(ByVal finder As patchfinder) As List(Of String)
+        Return Answering(Sub()
+                             finder.Button3.PerformClick()
+                             Dim deadline = Date.Now.AddSeconds(30)
+                             Do Until finder.Button1.Enabled OrElse Date.Now > deadline
+                                 Application.DoEvents()
+                             Loop
+                         End Sub)
+    End Function
+
     <Fact>
     Public Sub SelectFolderShowsTheChosenFolder()
         Dim folder = stands.Trainz(45123)
@@ -121,6 +133,14 @@ Public Class PatchFinderTests
             FindPatch(finder, stands.Trainz(44088), "No")
             Assert.Equal("44088_to_44531.exe", finder.Label5.Text)
             Assert.Contains("does not contain a Trainz installation", Assert.Single(FindPatch(finder, stands.Root)))
+            ' The service-pack page out of reach: the failure is shown, and the program goes on.
+            Dim proxy = WebRequest.DefaultWebProxy
+            WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:1")
+            Try
+                Assert.StartsWith("Error: Unable to download the list of patches.", Assert.Single(FindPatch(finder, stands.Trainz(45123))))
+            Finally
+                WebRequest.DefaultWebProxy = proxy
+            End Try
         End Using
     End Sub
 
@@ -130,22 +150,28 @@ Public Class PatchFinderTests
         Using finder As New patchfinder
             finder.Show()
             FindPatch(finder, folder)
-            Dim shown = Answering(Sub()
-                                      finder.Button3.PerformClick()
-                                      Dim deadline = Date.Now.AddSeconds(30)
-                                      Do Until finder.Button1.Enabled OrElse Date.Now > deadline
-                                          Application.DoEvents()
-                                      Loop
-                                  End Sub)
-            Assert.StartsWith("Warning: ", Assert.Single(shown))
+            Assert.StartsWith("Warning: ", Assert.Single(Install(finder)))
             Assert.Equal("Patch Complete.", finder.Label7.Text)
-            Assert.Equal($"45123_to_48249.exe {folder}/o {folder}", File.ReadAllText(Path.Combine(folder, "patch.log")).Trim())
+            Assert.Equal($"45123_to_48249.exe {folder} /o {folder}", File.ReadAllText(Path.Combine(folder, "patch.log")).Trim())
             Assert.False(File.Exists(Microsoft.VisualBasic.FileIO.SpecialDirectories.Temp & "\45123_to_48249.exe"))
             Assert.True(finder.Button2.Enabled)
             ' A build that the page gives only as a patch's target finds a text holding "style".
             FindPatch(finder, stands.Trainz(48249))
             Assert.Contains("already have the latest patch", Assert.Single(Answering(Sub() finder.Button3.PerformClick())))
             Assert.Equal("Patch Complete.", finder.Label7.Text)
+            ' A patch that is only on the Beta server comes from there.
+            Dim beta = stands.Trainz(44088)
+            FindPatch(finder, beta, "Yes")
+            Assert.Single(Install(finder))
+            Assert.Equal("Patch Complete.", finder.Label7.Text)
+            Assert.Equal($"44088_to_46170.exe {beta} /o {beta}", File.ReadAllText(Path.Combine(beta, "patch.log")).Trim())
+            ' A patch on neither server: the failure is shown, nothing runs, and step 2 can be taken again.
+            Dim missing = stands.Trainz(46957)
+            FindPatch(finder, missing)
+            Assert.StartsWith("Error: Unable to download the patch.", Install(finder).Last())
+            Assert.NotEqual("Patch Complete.", finder.Label7.Text)
+            Assert.False(File.Exists(Path.Combine(missing, "patch.log")))
+            Assert.True(finder.Button2.Enabled)
         End Using
     End Sub
 

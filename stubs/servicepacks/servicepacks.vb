@@ -1,6 +1,7 @@
 ' Stand-in for the two web servers that the patch finder calls: the service-pack page
 ' (/servicepacks/) and the patch downloads (/patch/NAME and /Beta/NAME), whatever the host, so
-' that it serves as the HTTP proxy. Run as `servicepacks PORT FOLDER`; it serves FOLDER's files.
+' that it serves as the HTTP proxy. Run as `servicepacks PORT FOLDER`; it serves FOLDER's files,
+' and those of FOLDER/Beta under /Beta/.
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
@@ -20,6 +21,7 @@ Module servicepacks
                 Loop
                 Dim requested As String = New Uri(New Uri("http://host/"), target).AbsolutePath
                 Dim name As String = Path.GetFileName(requested)
+                Dim served As String = Path.Combine(folder, If(requested.StartsWith("/Beta/"), "Beta", ""), name)
                 Dim body As Byte() = Nothing
                 If requested = "/servicepacks/" Then
                     Dim links As New StringBuilder("<html><body>")
@@ -27,8 +29,8 @@ Module servicepacks
                         links.Append("<a href=""http://download.ts2009.com/patch/" & file & """ style=""display:block"">" & file & "</a>")
                     Next
                     body = Encoding.UTF8.GetBytes(links.Append("</body></html>").ToString())
-                ElseIf (requested = "/patch/" & name OrElse requested = "/Beta/" & name) AndAlso File.Exists(Path.Combine(folder, name)) Then
-                    body = File.ReadAllBytes(Path.Combine(folder, name))
+                ElseIf (requested = "/patch/" & name OrElse requested = "/Beta/" & name) AndAlso File.Exists(served) Then
+                    body = File.ReadAllBytes(served)
                 End If
                 Dim status As String = If(body Is Nothing, "404 Not Found", "200 OK")
                 If body Is Nothing Then body = Encoding.ASCII.GetBytes(status)
