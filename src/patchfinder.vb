@@ -1,8 +1,6 @@
 Imports System.IO
 Imports System.Net
-Imports System.Net.WebClient
 Imports System.ComponentModel
-Imports System.ComponentModel.Component
 
 Public Class patchfinder
     Private WithEvents wclient As New WebClient
