@@ -95,8 +95,8 @@ Public Class patchfinder
         Label7.Text = "Installing Patch, please Wait... (The program may freeze during patching)"
         My.Application.DoEvents()
         Try
-            Dim patchfile As String = """" & My.Computer.FileSystem.SpecialDirectories.Temp & "\" & Label5.Text & """ """ & Label3.Text & """ /o """ & Label3.Text & """"
-            Shell(patchfile, AppWinStyle.NormalFocus, True)
+            Dim patchCommand As String = """" & My.Computer.FileSystem.SpecialDirectories.Temp & "\" & Label5.Text & """ """ & Label3.Text & """ /o """ & Label3.Text & """"
+            Shell(patchCommand, AppWinStyle.NormalFocus, True)
             My.Application.DoEvents()
         Catch ex As Exception
             MsgBox("Unable to launch Patching program. This may be due to a bad download, or lack of permissions." + Chr(13) + "Message:" + ex.Message)
